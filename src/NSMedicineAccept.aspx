@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" CodeFile="~/NS/NSMedicineAccept.aspx.vb"
+<%@ Page Language="VB" AutoEventWireup="false" CodeBehind="NSMedicineAccept.aspx.vb"
     Inherits="NS_NSMedicineAccept" %>
 
 <!DOCTYPE html PUBLIC "-//W3C//DTD XHTML 1.0 Transitional//EN" "http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd">
