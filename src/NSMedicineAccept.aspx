@@ -10,6 +10,24 @@
     <link href="../jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css" rel="stylesheet" />
     <script type="text/javascript" src="../jqueryui/js/jquery-1.9.0.js"></script>
     <script type="text/javascript" src="../jqueryui/js/jquery-ui-1.10.0.custom.js"></script>   
+    <script type="text/javascript">
+        function ShowError(type, message) {
+            $(function () {
+                $('#divErrorMessage').text(message).dialog({ title: type, modal: true, buttons: { OK: function () { $(this).dialog('close'); } } });
+            });
+        }
+        function DispMedbillDetl(bmcslno) {
+            $.ajax({ type: 'POST', url: 'NSMedicineAccept.aspx/DispMedbillDetl', contentType: 'application/json; charset=utf-8', dataType: 'json',
+                data: JSON.stringify({ paramData: { bmcslno: bmcslno } }),
+                success: function (result) { $(function () { $('#divMedDetl').html(result.d); }); }
+            });
+        }
+        $(document).on('click', '#tblmedAcc tbody tr', function () {
+            $(this).addClass('selectedCell').siblings().removeClass('selectedCell');
+            DispMedbillDetl($(this).find("input[id*='hidBmcslno']").val());
+        });
+        $(document).on('click', '#btClose', function () { window.close(); });
+    </script>
     <link href="../css/EMRPatientRecord.css" rel="stylesheet" type="text/css" />
     <style type="text/css">
         .RWNew { background-color: #E6E6FA; box-shadow: 3px 3px 2px #A9A9A9; } 
@@ -82,7 +100,9 @@
                 <div id="divbillmst" style="box-sizing:border-box;width:100%" class="LGBorder LGShadow">
                   <asp:Repeater ID="RptMedAccept" runat="server" Visible="true">
                   <HeaderTemplate>
-                            </tbody> </table>
+                            <table id='tblmedAcc' class='CommonTable' width='100%' border='0' cellspacing='0' cellpadding='4'>
+                            <thead><tr><th>Sl#</th><th>Bill No</th><th>Bill Date</th><th>Pharmacy</th><th>Requested On</th><th>Patient ID</th><th>Patient Name</th><th>Select</th></tr></thead>
+                            <tbody>
                         </HeaderTemplate>
                         <ItemTemplate>
                             <tr class='RwData'>
@@ -122,6 +142,7 @@
                         </FooterTemplate>
                   </asp:Repeater>                     
                 </div>
+                <div id="divMedDetl"></div>
 
                
                     <asp:Button ID="btSave" AccessKey="S" runat="server" Text="Save[Alt + S]" CssClass="NewButton"

@@ -44,9 +44,10 @@ Public Class MedicineAcceptTests
         Return Attribute(Regex.Match(html, "<input [^>]*id=""" & id & """[^>]*>").Value, "value")
     End Function
 
-    ' The bill numbers of the list's rows.
+    ' The bill numbers of the rows in the list's table.
     Private Shared Function Bills(html As String) As String()
-        Return Regex.Matches(html, "<tr class='RwData'>\s*<td[^>]*>\s*\d+\s*</td>\s*<td>\s*(\S+)\s*</td>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToArray()
+        Dim list As String = Regex.Match(html, "<table id='tblmedAcc'.*?</table>", RegexOptions.Singleline).Value
+        Return Regex.Matches(list, "<tr class='RwData'>\s*<td[^>]*>\s*\d+\s*</td>\s*<td>\s*(\S+)\s*</td>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToArray()
     End Function
 
     <Fact>
