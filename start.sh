@@ -6,7 +6,7 @@ cd "$(dirname "$0")"
 root=$PWD run=$PWD/.run port=${PORT:-8080} fcgi=${FCGI_PORT:-9000}
 
 missing=""
-for p in mono-complete mono-fastcgi-server4 nginx-light mariadb-server libjs-jquery libjs-jquery-ui libjs-jquery-ui-theme-cupertino; do
+for p in curl mono-complete mono-fastcgi-server4 nginx-light mariadb-server libjs-jquery libjs-jquery-ui libjs-jquery-ui-theme-cupertino; do
     dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"
 done
 if [ -n "$missing" ]; then
