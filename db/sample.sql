@@ -20,7 +20,7 @@ INSERT INTO MED_CATEGORY VALUES ('TAB', 'TAB'), ('SYR', 'SYR'), ('CON', 'CONS');
 INSERT INTO ITEM VALUES
     ('I1', 'Paracetamol 500mg', 'TAB', 'PB2291', '2027-03-31', 12.5),
     ('I2', 'Cough Syrup 100ml', 'SYR', 'CS0045', '2027-08-15', 85),
-    ('I3', 'Gauze Roll', 'CON', 'GR01', NULL, 40);
+    ('I3', 'Gauze & Cotton Roll', 'CON', 'GR01', NULL, 40);
 
 INSERT INTO BILL_DETL (BMC_SLNO, ITC_CODE, BDN_QTY, BDN_LOOSE) VALUES
     (101, 'I1', 2, 4), (101, 'I3', 1, 0),

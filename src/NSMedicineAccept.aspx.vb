@@ -60,7 +60,7 @@ Partial Class NS_NSMedicineAccept
         End If
 
         Try
-            If ToDate < FromDate Then
+            If txtReqTo.Value <> "" And ToDate < FromDate Then
                 RunScript("ShowError('Warning','To date must be greater than from date')")
                 Exit Sub
             End If
@@ -83,6 +83,7 @@ Partial Class NS_NSMedicineAccept
             Catch ex As Exception
                 Dim _Gen As New GenFunction
                 _Gen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
+                RunScript("ShowError('Error','Failed to load');")
             End Try
         Catch ex As Exception
             _genFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
@@ -119,9 +120,9 @@ Partial Class NS_NSMedicineAccept
                 For Each dr In dt.Rows
                     iCounter = iCounter + 1
                     strTable = strTable & "<tr  class='RwData'><td id='thsl' class='tblRwIndx'>" & iCounter & "</td>"
-                    strTable = strTable & "<td style='white-space:normal;width:30%'>" & dr("ITC_DESC") & "</td>"
-                    strTable = strTable & "<td style='white-space:normal'>" & dr("MCC_ALIAS") & "</td>"
-                    strTable = strTable & "<td style='white-space:normal'>" & dr("ITC_BATCHNO") & "</td>"
+                    strTable = strTable & "<td style='white-space:normal;width:30%'>" & HttpUtility.HtmlEncode(dr("ITC_DESC")) & "</td>"
+                    strTable = strTable & "<td style='white-space:normal'>" & HttpUtility.HtmlEncode(dr("MCC_ALIAS")) & "</td>"
+                    strTable = strTable & "<td style='white-space:normal'>" & HttpUtility.HtmlEncode(dr("ITC_BATCHNO")) & "</td>"
                     If IsDBNull(dr("ITD_EXPDATE")) Then
                         strTable = strTable & "<td style='white-space:normal'></td>"
                     Else
@@ -135,7 +136,7 @@ Partial Class NS_NSMedicineAccept
                 strTable = strTable & "</tbody>"
 
             Else
-                strTable = strTable & "<tr><td colspan=6>No data available in table</td></tr>"
+                strTable = strTable & "<tr><td colspan=8>No data available in table</td></tr>"
             End If
             strTable = strTable & "</table>"
 
@@ -186,6 +187,7 @@ Partial Class NS_NSMedicineAccept
         Catch ex As Exception
             Dim _Gen As New GenFunction
             _Gen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
+            RunScript("ShowError('Error','Failed to save');")
         End Try
     End Sub
 

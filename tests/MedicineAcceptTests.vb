@@ -95,6 +95,8 @@ Public Class MedicineAcceptTests
         Dim table As String = items("101")
         Assert.Contains("<td style='white-space:normal'>31/03/2027</td><td style='text-align:center'>2</td><td style='text-align:center'>4</td><td style='text-align:right;padding-right:30px'>12.50</td>", table)
         Assert.Contains("<td style='white-space:normal'>GR01</td><td style='white-space:normal'></td>", table)
+        ' Stored text is shown as text.
+        Assert.Contains(">Gauze &amp; Cotton Roll<", table)
         Assert.Contains("No data available in table", items("102"))
     End Sub
 
