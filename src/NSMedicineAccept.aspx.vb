@@ -24,7 +24,7 @@ Partial Class NS_NSMedicineAccept
     End Sub
     Sub LoadMedBill()
         Dim _NSMedAcc As New NSMedicineAcceptBLL
-        Dim _dt As New DataTable
+        Dim _dt As DataTable
         Dim bmcslno As String
 
         If txtPatientID.Value.Trim().Length > 0 Then
@@ -81,8 +81,7 @@ Partial Class NS_NSMedicineAccept
                 RptMedAccept.DataBind()
                 RunScript("$('#tblmedAcc tr:first-child').addClass('selectedCell');", True)
             Catch ex As Exception
-                Dim _Gen As New GenFunction
-                _Gen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
+                _genFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
                 RunScript("ShowError('Error','Failed to load');")
             End Try
         Catch ex As Exception
@@ -93,7 +92,7 @@ Partial Class NS_NSMedicineAccept
         If addScriptTag Then
             Script = "$(document).ready(function() {   " & Script & "});"
         End If
-        ScriptManager.RegisterClientScriptBlock(Me, Me.[GetType](), (DateTime.Now.ToString("yyyyMMddHHmmss") & CStr(Rnd(1500))), Script, True)
+        ScriptManager.RegisterClientScriptBlock(Me, Me.GetType(), (DateTime.Now.ToString("yyyyMMddHHmmss") & CStr(Rnd(1500))), Script, True)
     End Sub
     <System.Web.Services.WebMethod()> _
     Public Shared Function DispMedbillDetl(paramData As Dictionary(Of String, String)) As String
@@ -156,7 +155,6 @@ Partial Class NS_NSMedicineAccept
         Try
             With RptMedAccept
                 For i As Integer = 0 To .Items.Count - 1
-                    chkbox = New HtmlInputCheckBox
                     chkbox = DirectCast(.Items(i).FindControl("chkConfirm"), HtmlInputCheckBox)
                     If chkbox.Checked Then
                         Bmd = DirectCast(.Items(i).FindControl("hidDrslno"), HtmlInputHidden).Value
@@ -185,8 +183,7 @@ Partial Class NS_NSMedicineAccept
 
             End If
         Catch ex As Exception
-            Dim _Gen As New GenFunction
-            _Gen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
+            _genFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
             RunScript("ShowError('Error','Failed to save');")
         End Try
     End Sub
