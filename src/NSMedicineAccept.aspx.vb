@@ -149,32 +149,32 @@ Partial Class NS_NSMedicineAccept
     Sub Savedata()
         Dim chkbox As HtmlInputCheckBox
         Dim NSMedAcce As New NSMedicineAcceptBLL
-        Dim BmdSlno As New List(Of String)
-        Dim Bmd As String
+        Dim DrSlnos As New List(Of String)
+        Dim DrSlno As String
 
         Try
             With RptMedAccept
                 For i As Integer = 0 To .Items.Count - 1
                     chkbox = DirectCast(.Items(i).FindControl("chkConfirm"), HtmlInputCheckBox)
                     If chkbox.Checked Then
-                        Bmd = DirectCast(.Items(i).FindControl("hidDrslno"), HtmlInputHidden).Value
-                        BmdSlno.Add(Bmd)
+                        DrSlno = DirectCast(.Items(i).FindControl("hidDrslno"), HtmlInputHidden).Value
+                        DrSlnos.Add(DrSlno)
                     End If
                 Next
             End With
 
-            If BmdSlno.Count = 0 Then
+            If DrSlnos.Count = 0 Then
                 RunScript("ShowError('Warning','Please select any request');")
                 Return
             Else
                 If Request("callfrom") = "MEDDEL" Then
-                    If NSMedAcce.SaveDelivery(BmdSlno) Then
+                    If NSMedAcce.SaveDelivery(DrSlnos) Then
                         RunScript("ShowError('Info','Data updated successfully');")
                     Else
                         RunScript("ShowError('Error','Failed to save');")
                     End If
                 Else
-                    If NSMedAcce.SaveAcceptance(BmdSlno) Then
+                    If NSMedAcce.SaveAcceptance(DrSlnos) Then
                         RunScript("ShowError('Info','Data updated successfully');")
                     Else
                         RunScript("ShowError('Error','Failed to save');")
