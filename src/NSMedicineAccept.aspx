@@ -113,13 +113,13 @@
                                     <%#Convert.ToString(Container.DataItem("BM_NO"), System.Globalization.CultureInfo.CurrentCulture)%>
                                 </td>
                                 <td>
-                                    <%#Convert.ToString(Format(Container.DataItem("BMD_DATE"), "dd/MM/yyyy"), System.Globalization.CultureInfo.CurrentCulture)%>
+                                    <%#Format(Container.DataItem("BMD_DATE"), "dd/MM/yyyy")%>
                                 </td>
                                 <td style="white-space:normal">
                                     <%#Convert.ToString(Container.DataItem("PHC_NAME"), System.Globalization.CultureInfo.CurrentCulture)%>
                                 </td>
                                  <td>
-                                    <%#Convert.ToString(Format(Container.DataItem("DRD_DATE"), "dd/MM/yyyy hh:mm:ss tt"), System.Globalization.CultureInfo.CurrentCulture)%>
+                                    <%#Format(Container.DataItem("DRD_DATE"), "dd/MM/yyyy hh:mm:ss tt")%>
                                 </td>
                                 
                                 <td>
